@@ -23,6 +23,37 @@ Public Class Main
     End Enum
 
     ''' <summary>
+    ''' Shows the tray icon, then hands the watched folder's exports to the adjuster and waits,
+    ''' while Repeat. An unreadable ini file ends it at once.
+    ''' </summary>
+    <STAThread()> _
+    Public Shared Sub Main()
+        Try
+            SetErrorMode(ErrorModes.SEM_FAILCRITICALERRORS)
+        Catch ex As Exception
+        End Try
+        Try
+            Application.EnableVisualStyles()
+        Catch ex As Exception
+        End Try
+        [this] = New Main
+        ni = New UIIcon(AddressOf [this].Quit)
+        Try
+            ni.ShowIcon()
+            If [this].ReadIni() Then
+                Do
+                    [this].ExportFiles()
+                    [this].Delay()
+                Loop While [this].Repeat
+            End If
+        Catch ex As Exception
+            StoreDEX.Log.WriteMainLog(ex)
+        Finally
+            ni.HideIcon()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' False when repeating is turned off in the ini file or Quit has been called.
     ''' </summary>
     Public ReadOnly Property Repeat() As Boolean
@@ -102,6 +133,7 @@ Public Class Main
         StoreDEX.DexSettings.Load()
         session = IO.Path.Combine(StoreDEX.DexSettings.Value.DataDir, sFilename)
         outfile = IO.Path.Combine(IO.Path.Combine(session, "transmit"), "Response.895")
+        If IO.Directory.Exists(session) Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(outfile))
         If StoreDEX.DexSettings.Value.Debug Then
             logfile = StoreDEX.DatedLogFile.AJPathName(StoreDEX.DexSettings.Value.DataDir, Now)
         Else

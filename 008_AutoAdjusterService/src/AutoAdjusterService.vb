@@ -89,7 +89,7 @@ Public Class AutoAdjusterService
 
 #End Region
 
-    Private Overloads Sub OnStart()
+    Private Sub StartWatching()
         SetStatus(AutoStatusType.Starting)
         ReadIni()
         ' If ReadIni failed, filepath is still Nothing, which Directory.Exists reports as missing.
@@ -108,7 +108,7 @@ Public Class AutoAdjusterService
 
     Protected Overrides Sub OnStart(ByVal args() As String)
         Try
-            OnStart()
+            StartWatching()
         Catch ex As Exception
             Log.WriteMainLog(ex)
         End Try
@@ -173,6 +173,7 @@ Public Class AutoAdjusterService
         DexSettings.Load()
         session = IO.Path.Combine(DexSettings.Value.DataDir, dmsName)
         outfile = Path.Combine(Path.Combine(session, "transmit"), "Response.895")
+        If Directory.Exists(session) Then Directory.CreateDirectory(Path.GetDirectoryName(outfile))
         If DexSettings.Value.Debug Then
             logfile = DatedLogFile.AJPathName(DexSettings.Value.DataDir, Now)
         Else
@@ -310,7 +311,7 @@ Public Class AutoAdjusterService
         Try
             ' Lines must be separated by CRLF. The first line is the folder and the second is the
             ' delay in milliseconds.
-            config = Split(File.ReadAllText(Path.Combine(StartupPath, "AutoAdjuster.ini")).Trim(), ControlChars.CrLf)
+            config = Split(File.ReadAllText(Path.Combine(StartupPath, "AutoAdjuster.ini")).Trim(), vbCrLf)
         Catch ex As Exception
             m_Log.Write("Read ini Failed: " + ex.Message)
             Return False

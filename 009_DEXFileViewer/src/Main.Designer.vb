@@ -288,6 +288,7 @@ Partial Class Main
         'DGCUOM
         '
         Me.DGCUOM.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.AllCells
+        Me.DGCUOM.DataPropertyName = "UOM"
         Me.DGCUOM.HeaderText = "UOM"
         Me.DGCUOM.Name = "DGCUOM"
         Me.DGCUOM.ReadOnly = True

@@ -95,10 +95,9 @@ Public Enum ErrorModes As UInteger
         End If
         If Me.LBFiles.SelectedIndex >= 0 Then
             Try
-                ' Items are DataRowView rows, so the path is read from the row's "FullName"
-                ' column. Any failure, such as a moved or locked file, just leaves the text box
-                ' blank.
-                Me.TxtFileInfo.Text = System.IO.File.ReadAllText(DirectCast(Me.LBFiles.Items(Me.LBFiles.SelectedIndex), System.Data.DataRowView)(Me.LBFiles.ValueMember).ToString)
+                ' Items are ListFile objects, so the path is the selected value, their "FullName".
+                ' Any failure, such as a moved or locked file, just leaves the text box blank.
+                Me.TxtFileInfo.Text = System.IO.File.ReadAllText(Me.LBFiles.SelectedValue.ToString)
             Catch ex As System.Exception
                 Me.TxtFileInfo.Text = String.Empty
             End Try

@@ -9,12 +9,12 @@ Public Class Main
     Public Shared Sub Main(ByVal args() As String)
 
         Dim instances As Integer = 1
-        ' Ends every other process with this one's name and skips itself. The first failure stops
-        ' the loop and is ignored.
+        ' Ends every other copy of this program in this session and skips itself. The first failure
+        ' stops the loop and is ignored.
         If Array.IndexOf(args, "-k") <> -1 Then
             ' KILL SWITCH
             Try
-                For Each p As Process In Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName)
+                For Each p As Process In StoreDEX.Session.GetProcessCopies
                     If Process.GetCurrentProcess.Id <> p.Id Then p.Kill()
                 Next
             Catch ex As Exception ' explict silence

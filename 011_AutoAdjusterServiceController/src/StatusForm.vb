@@ -26,7 +26,7 @@ Public Class StatusForm
         If filedelay <= 0 Then filedelay = 5000
         ' Rounds down to the 100 ms step, e.g. 5250 becomes 5200; the clamp that follows keeps it
         ' within 500 to 10000, since NumericUpDown rejects values outside its range.
-        filedelay = filedelay \ 100 * 100
+        filedelay = (filedelay \ 100) * 100
         If filedelay > nudDelay.Maximum Then
             filedelay = Convert.ToInt32(nudDelay.Maximum)
         ElseIf filedelay < nudDelay.Minimum Then
@@ -71,13 +71,13 @@ Public Class StatusForm
             This.Dispose()
             This = Nothing
         End Try
-        Application.ExitThread()
     End Sub
 
     Public Sub SafeUpdate(ByVal Image As Icon, ByVal status As String)
         If Me.InvokeRequired Then
-            ' Invoke blocks the calling thread until the UI thread has applied the update.
-            Me.Invoke(New Action(Of Icon, String)(AddressOf UpdateStatus), Image, status)
+            ' BeginInvoke does not wait: the caller may be the main thread restarting the service
+            ' for this form's own blocked PathChanged call.
+            Me.BeginInvoke(New Action(Of Icon, String)(AddressOf UpdateStatus), Image, status)
         Else
             UpdateStatus(Image, status)
         End If
