@@ -25,29 +25,37 @@ Public Class SchemaTests
         Dim bad As String = SampleText().Replace("G83*2*6*EA", "G83*2*6X*EA") _
             .Replace("SE*15*0001" & vbCrLf, "SE*15*0001" & vbCrLf & "ZZ9*1" & vbCrLf).Replace("SE*9*0002", "SE*8*0002")
         Dim f As String = IO.Path.GetTempFileName
+        Dim f2 As String = IO.Path.GetTempFileName
         IO.File.WriteAllText(f, bad)
         Dim m As New DEXFileDebugger.Main(f)
         Try
             m.Show()
             Windows.Forms.Application.DoEvents()
             Dim dg As Windows.Forms.DataGridView = DirectCast(m.Controls.Find("DGErr", True)(0), Windows.Forms.DataGridView)
-            Dim rows As New List(Of String)
-            For Each r As Windows.Forms.DataGridViewRow In dg.Rows
-                rows.Add(r.Cells(0).Value & " " & r.Cells(1).Value)
-            Next
+            Dim rows = Function() dg.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) r.Cells(0).Value & " " & r.Cells(1).Value).ToArray
+            Dim click = Sub(row As Integer) GetType(Windows.Forms.DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) _
+                .Invoke(dg, New Object() {New Windows.Forms.DataGridViewCellEventArgs(1, row)})
             Assert.Equal(New String() {"8 G83-02: '6X' is not of type R", _
                 "15 G85-01: integrity check 'C56E' does not match 'E331'", _
                 "17 Unknown segment 'ZZ9'", _
-                "26 SE-01: 9 segments counted, SE says '8'"}, rows)
+                "26 SE-01: 9 segments counted, SE says '8'"}, rows())
 
-            GetType(Windows.Forms.DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) _
-                .Invoke(dg, New Object() {New Windows.Forms.DataGridViewCellEventArgs(1, 0)})
+            click(0)
             Dim txt As Windows.Forms.RichTextBox = DirectCast(m.Controls.Find("Txt", True)(0), Windows.Forms.RichTextBox)
             Assert.Equal("6X", txt.SelectedText)
             Assert.StartsWith("08 >" & vbTab & "G83*2*6X", txt.Lines(7))
+
+            ' Then another batch, set as File > Open sets it.
+            IO.File.WriteAllText(f2, SampleText().Replace("G85*8FFB", "G85*8FFC").Replace("DXE*1*2", "DXE*1*3"))
+            GetType(DEXFileDebugger.Main).GetProperty("File", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(m, f2)
+            Assert.Equal(New String() {"24 G85-01: integrity check '8FFC' does not match '8FFB'", "26 DXE-02: 2 sets counted, DXE says '3'"}, rows())
+            click(0)
+            Assert.Equal("8FFC", txt.SelectedText)
+            Assert.StartsWith("24 >" & vbTab & "G85*8FFC", txt.Lines(23))
         Finally
             m.Dispose()
             IO.File.Delete(f)
+            IO.File.Delete(f2)
         End Try
     End Sub
 

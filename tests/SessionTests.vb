@@ -59,6 +59,8 @@ Public Class SessionTests
         Assert.Equal(7, r.Length)
         Assert.StartsWith("1042INV1           D111111111222222222261210VEND1     SHIP1 20261210PO1   ", r(0))
         Assert.StartsWith("20001000012000CA012345678912000012500000012COLA                000019901000001000A  02012345678905", r(1))
+        ' A line without a charge: blank charge, handling code "00".
+        Assert.StartsWith("20002000006000EA023456789013000025000000001CHIPS               000000000000000000   00023456789016", r(2))
         Assert.StartsWith("3000018000000300000000050000F  06", r(3))
         Assert.StartsWith("20001000002000CA012345678912000012500000012COLA                000000000000005000C  02", r(5))
         Assert.Contains("2 Invoices Exported: INV1, INV2", IO.File.ReadAllText(log))

@@ -101,6 +101,8 @@ Public Class Main
 
                 Me.MarkedLine = 0
                 m_pad = sl.Length.ToString.Length
+                ' Under Mono SelectionFont fails after Clear unless the selection was at the start.
+                Me.Txt.Select(0, 0)
                 Me.Txt.Clear()
                 ' One tab stop leaves room for the digits plus the two-character mark, so data
                 ' columns line up whether or not a line is marked.

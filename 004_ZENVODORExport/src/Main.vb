@@ -270,7 +270,7 @@ Public Class Main
     Public Sub WriteAdj()
         Write(0, 9)
         Write("", 3)
-        Write("", 2)
+        Write(0, 2)
     End Sub
 
     Public Sub WriteFooter(ByVal Invoice As DexInvoiceHeader)
