@@ -84,6 +84,13 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub InstallerCommitCreatesInstallFolder()
+        Dim d As String = IO.Path.Combine(IO.Path.GetTempPath, IO.Path.GetRandomFileName, "StoreDEXApp", "sub")
+        VistaInstallerHost.Host.Main(New String() {d})
+        Assert.True(IO.Directory.Exists(d))
+    End Sub
+
+    <Fact>
     Public Sub CrcAndSignature()
         Assert.Equal("BB3D", CRC.Cal("123456789").ToString("X4"))
         Assert.NotEqual("BB3D", CRC.GenerateSignature("123456789", &H1234))
