@@ -44,7 +44,7 @@ Public Class AutoTests
         si.UseShellExecute = False
         If standIn Then
             ' As the controller's start command: the stand-in on MONO_PATH; its own temp folder
-            ' keeps the lock file and the messages apart from other runs.
+            ' keeps the lock file apart from other runs.
             si.EnvironmentVariables("MONO_PATH") = Path.Combine(t, "stubs")
             si.EnvironmentVariables("TMPDIR") = Path.Combine(t, "tmp")
         End If
@@ -109,32 +109,38 @@ Public Class AutoTests
         Assert.False(File.Exists(Path.Combine(t, "data", "s2", "transmit", "Response.895")))
     End Sub
 
+    ''' <summary>
+    ''' The statuses the service dropped, in order, into a listener folder that this process owns on
+    ''' the AutoUI channel of the installed programs' data folder.
+    ''' </summary>
+    Private Shared Function Statuses(ByVal inbox As String) As List(Of String)
+        Dim files() As String = Directory.GetFiles(inbox, "*.msg")
+        Array.Sort(files, StringComparer.Ordinal)
+        Return files.Select(Function(f) File.ReadAllText(f).Split(New Char() {vbLf(0)}, 3)).Where(Function(p) p(0) = ProcMsg.AutoService.ToString) _
+            .Select(Function(p) New ProcMsg.AutoSrvMsg(p(2)).Status.Value.ToString).ToList
+    End Function
+
     <Fact>
     Public Sub ServiceAnswersExportAndReportsEachStatus()
         Dim t As String = Install(200)
         Dim lock As String = Path.Combine(t, "svc.lock")
-        Dim got As New List(Of String)
-        Using l As New ProcMsg(ProcMsg.AutoUI, Session.Id)
-            AddHandler l.MsgReceived, Sub(src As Guid, sid As Integer, msg As String)
-                                          SyncLock got
-                                              If src = ProcMsg.AutoService Then got.Add(New ProcMsg.AutoSrvMsg(msg).Status.Value.ToString)
-                                          End SyncLock
-                                      End Sub
-            Try
-                File.WriteAllText(Path.Combine(t, "watch", "s1.txt"), Export(t, True))
-                Run(t, "mono-service", String.Format("-l:{0} -d:{1} {1}/AutoAdjusterService.exe", lock, t))
-                WaitFor(Function() File.Exists(Path.Combine(t, "data", "s1", "transmit", "Response.895")) AndAlso Not File.Exists(Path.Combine(t, "watch", "s1.txt")), "no response")
-                Term(lock)
-                WaitFor(Function() Not File.Exists(lock), "service did not stop")
-                WaitFor(Function() got.Contains("Stoped"), "no Stoped message")
-            Finally
-                Term(lock)
-            End Try
-        End Using
+        Dim inbox As String = Path.Combine(t, "data", "StoreDEX.ProcMsg", ProcMsg.AutoUI.ToString, Session.Id & "_" & Process.GetCurrentProcess.Id & "_0")
+        Directory.CreateDirectory(inbox)
+        Try
+            File.WriteAllText(Path.Combine(t, "watch", "s1.txt"), Export(t, True))
+            Run(t, "mono-service", String.Format("-l:{0} -d:{1} {1}/AutoAdjusterService.exe", lock, t))
+            WaitFor(Function() File.Exists(Path.Combine(t, "data", "s1", "transmit", "Response.895")) AndAlso Not File.Exists(Path.Combine(t, "watch", "s1.txt")), "no response")
+            Term(lock)
+            WaitFor(Function() Not File.Exists(lock), "service did not stop")
+            WaitFor(Function() Statuses(inbox).Contains("Stoped"), "no Stoped message")
+        Finally
+            Term(lock)
+        End Try
         Dim log As String = File.ReadAllText(Path.Combine(t, "AutoAdjusterService.log"))
         For Each s As String In {"Starting", "Running", "Processing: Processing Adjustments For s1 ...", "Stopping", "Stoped"}
             Assert.Contains("AutoAdjusterService: " & s & vbCrLf, log)
         Next
+        Dim got As List(Of String) = Statuses(inbox)
         Assert.Equal({"Starting", "Running", "Processing"}, got.Take(3))
         Assert.Contains("Stopping", got)
     End Sub
@@ -163,7 +169,7 @@ Public Class AutoTests
         Dim log As String = Path.Combine(t, "AutoAdjusterService.log")
         Dim ui As Process = Start(t, "AutoAdjusterServiceController.exe", "", True)
         Try
-            WaitFor(Function() Directory.Exists(Path.Combine(t, "tmp", "StoreDEX.ProcMsg", ProcMsg.AutoUI.ToString)), "controller not listening")
+            WaitFor(Function() Directory.Exists(Path.Combine(t, "data", "StoreDEX.ProcMsg", ProcMsg.AutoUI.ToString)), "controller not listening")
             ' A second copy passes each switch to the running one and ends.
             Run(t, "AutoAdjusterServiceController.exe", "-start", True)
             WaitFor(Function() Up(lock), "not started")
@@ -188,7 +194,7 @@ Public Class AutoTests
         ' A listener folder of a process that has ended.
         Dim gone As Process = Process.Start("true")
         gone.WaitForExit()
-        Dim dead As String = Path.Combine(Path.GetTempPath, "StoreDEX.ProcMsg", ProcMsg.AutoUI.ToString, "7_" & gone.Id & "_1")
+        Dim dead As String = Path.Combine(DexSettings.Value.DataDir, "StoreDEX.ProcMsg", ProcMsg.AutoUI.ToString, "7_" & gone.Id & "_1")
         Directory.CreateDirectory(dead)
         Dim a As New List(Of String), b As New List(Of String)
         Using la As New ProcMsg(ProcMsg.AutoUI, 7), lb As New ProcMsg(ProcMsg.AutoUI, 7)

@@ -1,7 +1,8 @@
 ''' <summary>
-''' Messages between processes of this machine. Each listener owns a folder under the temp folder,
+''' Messages between processes of this machine. Each listener owns a folder under the data folder,
 ''' StoreDEX.ProcMsg\channel\sid_pid_n, that senders drop message files into; the listener reads
-''' and deletes them in the order they were written.
+''' and deletes them in the order they were written. Not the temp folder: that is per user, and
+''' the service and the controller run as different users.
 ''' </summary>
 Public Class ProcMsg
     Implements IDisposable
@@ -31,7 +32,7 @@ Public Class ProcMsg
     End Sub
 
     Private Shared Function ChannelDir(ByVal channel As Guid) As String
-        Return IO.Path.Combine(IO.Path.Combine(IO.Path.GetTempPath, "StoreDEX.ProcMsg"), channel.ToString)
+        Return IO.Path.Combine(IO.Path.Combine(DexSettings.Value.DataDir, "StoreDEX.ProcMsg"), channel.ToString)
     End Function
 
     Private Sub Listen()

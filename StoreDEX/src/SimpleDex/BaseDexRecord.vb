@@ -35,7 +35,10 @@ Namespace SimpleDex
                 r.AddRange(Parse(s, String.Empty))
             Else
                 For Each f As String In files
-                    r.AddRange(Parse(IO.File.ReadAllText(f), f))
+                    ' Shared for writing too: 013 holds its answer file open in the session folder.
+                    Using rd As New IO.StreamReader(New IO.FileStream(f, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite))
+                        r.AddRange(Parse(rd.ReadToEnd, f))
+                    End Using
                 Next
             End If
             Return r
