@@ -99,11 +99,14 @@ Public Class AutoTests
     Public Sub AutoAdjusterAnswersChangedExportOnce()
         ' A negative delay: one pass, then the program ends.
         Dim t As String = Install(-1)
-        File.WriteAllText(Path.Combine(t, "watch", "s1.txt"), Export(t, True))
+        ' A session name long enough that the tray text has to be cut.
+        Dim s1 As String = "s1_with_a_name_of_thirty_three_ch"
+        File.WriteAllText(Path.Combine(t, "watch", s1 & ".txt"), Export(t, True))
+        Directory.Move(Path.Combine(t, "data", "s1"), Path.Combine(t, "data", s1))
         File.WriteAllText(Path.Combine(t, "watch", "s2.txt"), Export(t, False))
         Run(t, "AutoAdjuster.exe", "")
-        Assert.False(File.Exists(Path.Combine(t, "watch", "s1.txt")))
-        Assert.Contains("G89*1*10*CA*012345678905", File.ReadAllText(Path.Combine(t, "data", "s1", "transmit", "Response.895")))
+        Assert.False(File.Exists(Path.Combine(t, "watch", s1 & ".txt")))
+        Assert.Contains("G89*1*10*CA*012345678905", File.ReadAllText(Path.Combine(t, "data", s1, "transmit", "Response.895")))
         ' Nothing changed in s2: DexAdjuster fails, the export stays and no response is left.
         Assert.True(File.Exists(Path.Combine(t, "watch", "s2.txt")))
         Assert.False(File.Exists(Path.Combine(t, "data", "s2", "transmit", "Response.895")))
@@ -130,6 +133,12 @@ Public Class AutoTests
             File.WriteAllText(Path.Combine(t, "watch", "s1.txt"), Export(t, True))
             Run(t, "mono-service", String.Format("-l:{0} -d:{1} {1}/AutoAdjusterService.exe", lock, t))
             WaitFor(Function() File.Exists(Path.Combine(t, "data", "s1", "transmit", "Response.895")) AndAlso Not File.Exists(Path.Combine(t, "watch", "s1.txt")), "no response")
+            ' A pass without the watched folder is reported, and the service goes on once it is back.
+            Directory.Delete(Path.Combine(t, "watch"))
+            WaitFor(Function() File.ReadAllText(Path.Combine(t, "AutoAdjusterService.log")).Contains("Failed: "), "no Failed")
+            Directory.CreateDirectory(Path.Combine(t, "watch"))
+            File.WriteAllText(Path.Combine(t, "watch", "s2.txt"), Export(t, True))
+            WaitFor(Function() Not File.Exists(Path.Combine(t, "watch", "s2.txt")), "not processed after the folder came back")
             Term(lock)
             WaitFor(Function() Not File.Exists(lock), "service did not stop")
             WaitFor(Function() Statuses(inbox).Contains("Stoped"), "no Stoped message")

@@ -33,6 +33,13 @@ Public Class CoreTests
     Public Sub IntegrityCheckerCountsWrongG85()
         Assert.Equal(0, DexIntegrityChecker.Main.Main(New String() {TempFile(Batch)}))
         Assert.Equal(1, DexIntegrityChecker.Main.Main(New String() {TempFile(Batch.Replace("G85*C56E", "G85*C56F"))}))
+        ' A named file that is missing fails; standard input is not read in its place.
+        Dim si As New ProcessStartInfo("mono", """" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DexIntegrityChecker.exe") & """ missing.894") With {.UseShellExecute = False, .RedirectStandardInput = True}
+        Using p As Process = Process.Start(si)
+            p.StandardInput.Close()
+            p.WaitForExit()
+            Assert.Equal(1, p.ExitCode)
+        End Using
     End Sub
 
     <Fact>
@@ -54,8 +61,11 @@ Public Class CoreTests
     Public Sub G84AckMakerAnswersSupplierAdjustmentsOnly()
         Dim adj As String = MakeSet("ST*895*0001", "G87*S*D*INV1001*C56E*2*20261212", "G84*18*2900")
         Dim outf As String = IO.Path.GetTempFileName
-        Assert.Equal(0, G84AckMaker.Main.Main(New String() {TempFile(adj & MakeSet("ST*895*0002", "G87*S*C*INV1002*8FFB*1", "G88*X", "G84*2*250")), outf}))
+        ' A set without G85 is not acknowledged and takes no control number.
+        Dim noG85 As String = "ST*895*0003" & vbCrLf & "G87*S*D*INV9*C56E*2" & vbCrLf & "G84*1*1" & vbCrLf & "SE*4*0003" & vbCrLf
+        Assert.Equal(0, G84AckMaker.Main.Main(New String() {TempFile(noG85 & adj & MakeSet("ST*895*0002", "G87*S*C*INV1002*8FFB*1", "G88*X", "G84*2*250")), outf}))
         Dim l() As String = DexLine.SplitDexTextLines(IO.File.ReadAllText(outf))
+        Assert.Equal("ST*895*0001", l(1))
         Assert.Equal("G87*R*D*INV1001*" & New DexLine(DexLine.SplitDexTextLines(adj)(3), 4).Field(1) & "*3*20261212", l(2))
         Assert.Equal("DXE*0*1", l(6))
         Assert.Equal(1, G84AckMaker.Main.Main(New String() {TempFile(Batch), IO.Path.GetTempFileName}))
@@ -72,6 +82,10 @@ Public Class CoreTests
         Assert.StartsWith("3000018000000300000000050000F  06", l(3))
         Assert.EndsWith("2 Invoices Exported: INV1001, INV1002", IO.File.ReadAllLines(logf)(0))
         Assert.Equal(2, SelteZa.Main.Main(New String() {}))
+        ' An invoice that cannot be written is logged and fails the run; the others are written.
+        Assert.Equal(1, SelteZa.Main.Main(New String() {TempFile(Batch.Replace("G83*1*2*CA", "G83*1*99999999999999999999*CA")), outf, logf}))
+        Assert.Equal(4, IO.File.ReadAllLines(outf).Length)
+        Assert.Contains("Could not Export Invoice: INV1002", IO.File.ReadAllText(logf))
     End Sub
 
     <Fact>

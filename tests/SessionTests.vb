@@ -65,6 +65,11 @@ Public Class SessionTests
         Assert.StartsWith("20001000002000CA012345678912000012500000012COLA                000000000000005000C  02", r(5))
         Assert.Contains("2 Invoices Exported: INV1, INV2", IO.File.ReadAllText(log))
         Assert.Equal(2, ZENVODORExport.Main.Main(New String() {}))
+        ' A quantity too large to write fails the run, and the log says so.
+        Dim a As String = IO.Path.Combine(d, "a.894")
+        IO.File.WriteAllText(a, IO.File.ReadAllText(a).Replace("G83*1*12*CA", "G83*1*99999999999999999999*CA"))
+        Assert.Equal(1, ZENVODORExport.Main.Main(New String() {a, out, log}))
+        Assert.Contains("ZENVODOR Export  Failed", IO.File.ReadAllText(log))
     End Sub
 
     <Fact>
@@ -94,6 +99,8 @@ Public Class SessionTests
         IO.File.WriteAllText(exp, Export(New DexSession(d), False).Replace("CHIPS" & vbTab & "6", "CHIPS" & vbTab & "4"))
         Dim out As String = IO.Path.Combine(d, "out.895")
         Dim log As String = IO.Path.Combine(NewFolder(), "adj.log")
+        ' An answer path that cannot be created fails; nothing goes to standard output instead.
+        Assert.Equal(1, DEXAdjuster.Main.Main(New String() {d, exp, IO.Path.Combine(d, "none", "out.895"), log}))
         Assert.Equal(0, DEXAdjuster.Main.Main(New String() {d, exp, out, log}))
         Dim r As List(Of BaseDexRecord) = BaseDexRecord.CreateDexRecords(out)
         Assert.Equal("INV1", r(0).RecNum)

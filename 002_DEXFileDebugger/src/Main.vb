@@ -283,8 +283,8 @@ Public Class Main
 
             ll = ll - 2
 
-            If ls > ll Then
-                Return ls - ll
+            If ll > ls Then
+                Return ll - ls
             Else
                 Return 0
             End If

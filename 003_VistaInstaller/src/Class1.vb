@@ -34,12 +34,13 @@ Public Class RegKeyFixer
         Dim lret As Int32
 
         Dim lresulthandle As IntPtr = IntPtr.Zero
-        Dim samDesired As Integer = &H2001F
+        ' Read, write and WRITE_DAC (&H40000), which SetAccessControl needs to persist the rule.
+        Dim samDesired As Integer = &H6001F
 
         If is64bit Then
-            samDesired = &H100 Or &H2001F
+            samDesired = &H100 Or &H6001F
         Else
-            samDesired = &H200 Or &H2001F
+            samDesired = &H200 Or &H6001F
         End If
 
         m_name = "HKEY_LOCAL_MACHINE\Software\" & key
@@ -90,7 +91,7 @@ Public Class RegKeyFixer
         Dim rs As RegistrySecurity = GetAccessControl(AccessControlSections.All)
 
         rs.SetAccessRule(New RegistryAccessRule(New SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, _
-            Nothing), RegistryRights.FullControl, _
+            Nothing), RegistryRights.ReadKey Or RegistryRights.WriteKey, _
                 InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, _
                 PropagationFlags.None, AccessControlType.Allow))
 
@@ -173,7 +174,7 @@ Public Class VistaInstaller
             Dim di As DirectorySecurity = IO.Directory.GetAccessControl(d, AccessControlSections.All)
 
             di.SetAccessRule(New FileSystemAccessRule(New SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, _
-            Nothing), FileSystemRights.FullControl, _
+            Nothing), FileSystemRights.Modify, _
                 InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, _
                 PropagationFlags.None, AccessControlType.Allow))
 

@@ -50,9 +50,11 @@ Public Class Main
 
         Try
             [this].OutFile = New StreamWriter(args(1))
-        Catch ex As Exception
-            ' Without a usable output path, records go to standard output.
+        Catch ex As IndexOutOfRangeException
+            ' Without an output argument, records go to standard output.
             [this].OutFile = New StreamWriter(Console.OpenStandardOutput())
+        Catch ex As Exception
+            Return 1
         End Try
 
         Try
@@ -70,6 +72,9 @@ Public Class Main
                 WriteLog("ZENVODOR Export  Failed")
                 Return 1
             End If
+        Catch ex As Exception
+            WriteLog("ZENVODOR Export  Failed: " & ex.Message)
+            Return 1
         Finally
             Try
                 [this].OutFile.Close()

@@ -37,8 +37,10 @@ Public Class Main
         End Try
         Try
             this.OutFile = New IO.StreamWriter(args(1))
-        Catch
+        Catch ex As IndexOutOfRangeException
             this.OutFile = New IO.StreamWriter(Console.OpenStandardOutput)
+        Catch
+            Return 1
         End Try
         Try
             this.LogFile = New IO.StreamWriter(args(2), True)
@@ -89,7 +91,8 @@ Public Class Main
         Else
             WriteLog(i.ToString() & " Invoices Exported" & count)
         End If
-        Return True
+        ' Fails when an invoice could not be exported.
+        Return i = ds.FindAll(Function(r) TypeOf r Is SimpleDex.Dex894Record).Count
 
     End Function
 
@@ -119,6 +122,7 @@ Public Class Main
                     c += 1
                     isb.Append(X.RecNum).Append(", ")
                 Catch ex As Exception
+                    WriteLog("Could not Export Invoice: " & X.RecNum & ": " & ex.Message)
                 End Try
             End If
         Next

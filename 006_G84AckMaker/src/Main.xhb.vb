@@ -55,19 +55,23 @@ Public Module Main
         End Try
 
         Try
-            ' A missing argument or a file that cannot be opened falls back to standard input, so
-            ' the program can also run as a pipe.
+            ' A missing argument falls back to standard input, so the program can also run as a
+            ' pipe; a file that cannot be opened is a failure.
             InFile = New StreamReader(CStr(args(0)))
-        Catch ex As Exception
+        Catch ex As IndexOutOfRangeException
             InFile = New StreamReader(Console.OpenStandardInput)
+        Catch ex As Exception
+            Return 1
         End Try
 
         Try
             ' Same fallback as the input: without a second argument the batch goes to standard
             ' output.
             OutFile = New StreamWriter(CStr(args(1)))
-        Catch ex As Exception
+        Catch ex As IndexOutOfRangeException
             OutFile = New StreamWriter(Console.OpenStandardOutput)
+        Catch ex As Exception
+            Return 1
         End Try
 
         Try
@@ -82,7 +86,7 @@ Public Module Main
             If CreateReponse() = True Then
                 WriteLog("AckMaker Finished")
                 ' The calling batch file reads this exit code: 0 means an output batch was
-                ' written, 1 means no transaction qualified.
+                ' written, 1 means no transaction qualified (or a file could not be opened).
                 Return 0    ' Zero Errorlevel to ensure the batch file continues
             Else
                 WriteLog("AckMaker File Skipped")
@@ -188,9 +192,6 @@ Public Module Main
                         InvoiceDate = String.Empty
                     End Try
                     ValidData = True
-                    ' This count becomes the ST and SE control number suffix and the DXE trailer
-                    ' count, so it must rise only for acknowledged transactions.
-                    TotalInvoices = TotalInvoices + 1   'tally invoices for G97
                 Catch ex As Exception
                     ValidData = False
                 End Try
@@ -203,6 +204,9 @@ Public Module Main
             If m.Success Then
 
                 If ValidData Then
+                    ' This count becomes the ST and SE control number suffix and the DXE trailer
+                    ' count, so it must rise only for acknowledged transactions.
+                    TotalInvoices = TotalInvoices + 1   'tally invoices for G97
                     SeperatedData = m.ToString.Split("*"c)
                     ' The control number is "000" followed by the count, so the third
                     ' acknowledgment gets "0003".

@@ -175,20 +175,22 @@ Public Class Main
         param.Append(""""c)
 
         app = Process.Start(IO.Path.Combine(Application.StartupPath, "DexAdjuster.exe"), param.ToString)
-        ' This blocks without pumping messages, so the tray menu does not respond until the
-        ' adjuster exits.
-        app.WaitForExit()
-        ' A non-zero exit removes any response file left behind and ignores delete errors.
-        If app.ExitCode <> 0 Then
-            Try
-                IO.File.Delete(outfile)
-            Catch ex As Exception
+        Using app
+            ' This blocks without pumping messages, so the tray menu does not respond until the
+            ' adjuster exits.
+            app.WaitForExit()
+            ' A non-zero exit removes any response file left behind and ignores delete errors.
+            If app.ExitCode <> 0 Then
+                Try
+                    IO.File.Delete(outfile)
+                Catch ex As Exception
 
-            End Try
-            Return False
-        Else
-            Return True
-        End If
+                End Try
+                Return False
+            Else
+                Return True
+            End If
+        End Using
     End Function
 
     Public Sub Quit()

@@ -44,9 +44,10 @@ Public Class UIIcon
         End Set
     End Property
     Private Sub SetFixedText(ByVal value As String)
-        ' Text over 64 characters is cut to its first 61 characters plus "...", 64 in all.
-        If value.Length > 64 Then
-            value = value.Substring(0, 61) & "..."
+        ' The tray text must stay under 64 characters: longer text is cut to its first 60
+        ' characters plus "...", 63 in all.
+        If value.Length > 63 Then
+            value = value.Substring(0, 60) & "..."
         End If
         Me.NI.Text = value
     End Sub

@@ -212,19 +212,20 @@ Public Class AutoAdjusterService
         cmdline.Append(""""c)
         ' Each path is quoted so spaces stay inside one argument. The order is session, input,
         ' output, log.
-        Dim proc As Process = System.Diagnostics.Process.Start(Path.Combine(StartupPath, "DexAdjuster.exe"), cmdline.ToString)
-        ' There is no timeout, so an adjuster that never exits stalls both the polling loop and
-        ' OnStop.
-        proc.WaitForExit()
-        ' On a non-zero exit the response file is deleted so it cannot be taken for a complete
-        ' one. The input is kept, so it is retried on every later pass.
-        If proc.ExitCode <> 0 Then
-            Try
-                File.Delete(outfile)
-            Catch generatedExceptionName As Exception
-            End Try
-            Return False
-        End If
+        Using proc As Process = System.Diagnostics.Process.Start(Path.Combine(StartupPath, "DexAdjuster.exe"), cmdline.ToString)
+            ' There is no timeout, so an adjuster that never exits stalls both the polling loop and
+            ' OnStop.
+            proc.WaitForExit()
+            ' On a non-zero exit the response file is deleted so it cannot be taken for a complete
+            ' one. The input is kept, so it is retried on every later pass.
+            If proc.ExitCode <> 0 Then
+                Try
+                    File.Delete(outfile)
+                Catch generatedExceptionName As Exception
+                End Try
+                Return False
+            End If
+        End Using
         Return True
     End Function
 
@@ -266,7 +267,13 @@ Public Class AutoAdjusterService
     Private Sub BW_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BW.DoWork
         SetStatus(AutoStatusType.Running)
         Do
-            ExportFiles()
+            ' A failed pass (folder gone, adjuster missing, input locked) is reported, and the
+            ' next pass tries again.
+            Try
+                ExportFiles()
+            Catch ex As Exception
+                SetStatus(AutoStatusType.Failed, ex.Message)
+            End Try
             Delay()
         Loop Until BW.CancellationPending
     End Sub

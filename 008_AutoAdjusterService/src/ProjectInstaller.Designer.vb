@@ -89,42 +89,43 @@ Public Class ProjectInstaller
     End Function
 
     Public Shared Sub ServiceForAllUsers(ByVal Name As String)
-        Dim sc As New ServiceController(Name)
-        Dim dacl As Security.AccessControl.DiscretionaryAcl
-        Dim success As Boolean
+        Using sc As New ServiceController(Name)
+            Dim dacl As Security.AccessControl.DiscretionaryAcl
+            Dim success As Boolean
 
-        Dim psd As Byte() = New Byte() {}
-        Dim bufSizeNeeded As UInteger
-        success = QueryServiceObjectSecurity(sc.ServiceHandle, System.Security.AccessControl.SecurityInfos.DiscretionaryAcl, psd, 0, bufSizeNeeded)
-        If Not success Then
-            Dim errorCode As Integer = Marshal.GetLastWin32Error()
-            If errorCode = 122 Then 'ERROR_INSUFFICIENT_BUFFER //would expect this error
-                'set up the correctly sized buffer
-                ReDim psd(CInt(bufSizeNeeded) - 1)
-                'get data
-                success = QueryServiceObjectSecurity(sc.ServiceHandle, System.Security.AccessControl.SecurityInfos.DiscretionaryAcl, psd, bufSizeNeeded, bufSizeNeeded)
-            Else
-                Throw New ApplicationException("error calling QueryServiceObjectSecurity() to get DACL for " + Name + " Service: error code=" + CStr(errorCode))
+            Dim psd As Byte() = New Byte() {}
+            Dim bufSizeNeeded As UInteger
+            success = QueryServiceObjectSecurity(sc.ServiceHandle, System.Security.AccessControl.SecurityInfos.DiscretionaryAcl, psd, 0, bufSizeNeeded)
+            If Not success Then
+                Dim errorCode As Integer = Marshal.GetLastWin32Error()
+                If errorCode = 122 Then 'ERROR_INSUFFICIENT_BUFFER //would expect this error
+                    'set up the correctly sized buffer
+                    ReDim psd(CInt(bufSizeNeeded) - 1)
+                    'get data
+                    success = QueryServiceObjectSecurity(sc.ServiceHandle, System.Security.AccessControl.SecurityInfos.DiscretionaryAcl, psd, bufSizeNeeded, bufSizeNeeded)
+                Else
+                    Throw New ApplicationException("error calling QueryServiceObjectSecurity() to get DACL for " + Name + " Service: error code=" + CStr(errorCode))
+                End If
             End If
-        End If
-        If Not success Then Throw New ApplicationException("error calling QueryServiceObjectSecurity(2) to get DACL for " + Name + " Service: error code=" + CStr(Marshal.GetLastWin32Error()))
-        Dim sd As New System.Security.AccessControl.RawSecurityDescriptor(psd, 0)
-        'get dacl
-        Dim racl As System.Security.AccessControl.RawAcl = sd.DiscretionaryAcl
-        dacl = New System.Security.AccessControl.DiscretionaryAcl(False, False, racl)
-        'add access
-        dacl.AddAccess(System.Security.AccessControl.AccessControlType.Allow, New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.BuiltinUsersSid, Nothing), CInt(SERVICE_ACCESS.SERVICE_QUERY_STATUS Or SERVICE_ACCESS.SERVICE_START Or SERVICE_ACCESS.SERVICE_STOP Or SERVICE_ACCESS.SERVICE_USER_DEFINED_CONTROL), System.Security.AccessControl.InheritanceFlags.None, System.Security.AccessControl.PropagationFlags.None)
-        'write out dacl
-        Dim DACLbytes(dacl.BinaryLength - 1) As Byte
-        dacl.GetBinaryForm(DACLbytes, 0)
-        Dim newdacl As New System.Security.AccessControl.RawAcl(DACLbytes, 0)
-        'place new dacl in sd
-        sd.DiscretionaryAcl = newdacl
-        'write out sd
-        Dim sdBytes(sd.BinaryLength - 1) As Byte
-        sd.GetBinaryForm(sdBytes, 0)
-        success = SetServiceObjectSecurity(sc.ServiceHandle, Security.AccessControl.SecurityInfos.DiscretionaryAcl, sdBytes)
-        If Not success Then Throw New ApplicationException("error calling SetServiceObjectSecurity() for " + Name + " Service: error code=" + CStr(Marshal.GetLastWin32Error()))
+            If Not success Then Throw New ApplicationException("error calling QueryServiceObjectSecurity(2) to get DACL for " + Name + " Service: error code=" + CStr(Marshal.GetLastWin32Error()))
+            Dim sd As New System.Security.AccessControl.RawSecurityDescriptor(psd, 0)
+            'get dacl
+            Dim racl As System.Security.AccessControl.RawAcl = sd.DiscretionaryAcl
+            dacl = New System.Security.AccessControl.DiscretionaryAcl(False, False, racl)
+            'add access
+            dacl.AddAccess(System.Security.AccessControl.AccessControlType.Allow, New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.BuiltinUsersSid, Nothing), CInt(SERVICE_ACCESS.SERVICE_QUERY_STATUS Or SERVICE_ACCESS.SERVICE_START Or SERVICE_ACCESS.SERVICE_STOP Or SERVICE_ACCESS.SERVICE_USER_DEFINED_CONTROL), System.Security.AccessControl.InheritanceFlags.None, System.Security.AccessControl.PropagationFlags.None)
+            'write out dacl
+            Dim DACLbytes(dacl.BinaryLength - 1) As Byte
+            dacl.GetBinaryForm(DACLbytes, 0)
+            Dim newdacl As New System.Security.AccessControl.RawAcl(DACLbytes, 0)
+            'place new dacl in sd
+            sd.DiscretionaryAcl = newdacl
+            'write out sd
+            Dim sdBytes(sd.BinaryLength - 1) As Byte
+            sd.GetBinaryForm(sdBytes, 0)
+            success = SetServiceObjectSecurity(sc.ServiceHandle, Security.AccessControl.SecurityInfos.DiscretionaryAcl, sdBytes)
+            If Not success Then Throw New ApplicationException("error calling SetServiceObjectSecurity() for " + Name + " Service: error code=" + CStr(Marshal.GetLastWin32Error()))
+        End Using
     End Sub
 
 End Class

@@ -70,6 +70,7 @@ Partial Class FrmMain
         '
         Me.TxtHex.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TxtHex.Location = New System.Drawing.Point(3, 23)
+        Me.TxtHex.AcceptsReturn = True
         Me.TxtHex.Multiline = True
         Me.TxtHex.Name = "TxtHex"
         Me.TxtHex.Size = New System.Drawing.Size(286, 94)

@@ -81,7 +81,8 @@ Public Class Main
                     ' from the Close menu. Settings are saved only when the loop ends normally.
                     Application.Run()
                     My.Settings.Save()
-                Catch
+                Catch ex As Exception
+                    StoreDEX.Log.WriteMainLog(ex)
                 Finally
                     ' Dispose raises Disposed, which calls CleanUp. This runs even when Init or
                     ' the loop throws.
@@ -181,9 +182,9 @@ Public Class Main
     End Sub
     Private Sub SetFixedText(ByVal value As String)
         stext = value
-        ' stext keeps the full text for the status window. The tooltip is cut, so a 100-character
-        ' message becomes its first 61 characters plus "...", 64 in all.
-        If value.Length > 64 Then value = value.Substring(0, 61) & "..."
+        ' stext keeps the full text for the status window. The tooltip must stay under 64
+        ' characters, so a 100-character message becomes its first 60 characters plus "...".
+        If value.Length > 63 Then value = value.Substring(0, 60) & "..."
         NI.Text = value
     End Sub
 
@@ -451,8 +452,8 @@ Public Class Main
                     Exit Sub
                 End Try
                 ' Polls about every 10 ms and pumps messages so the tray stays responsive until
-                ' the service reports Stopped.
-                Do Until IsStopped
+                ' the service reports Stopped, or its status can no longer be read.
+                Do Until IsStopped OrElse Not SyncGetStatus.HasValue
                     Application.DoEvents() : Application.DoEvents()
                     Thread.Sleep(10)
                     Application.DoEvents()
@@ -461,6 +462,7 @@ Public Class Main
             Try
                 SC.Start()
             Catch ex As Exception
+                StoreDEX.Log.WriteMainLog(ex)
             End Try
         End If
     End Sub

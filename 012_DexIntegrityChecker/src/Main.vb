@@ -55,9 +55,12 @@ Public Class Main
         Try
             ' If we have a file name on the command line, use it
             Infile = New System.IO.StreamReader(args(0))
-        Catch ex As Exception
+        Catch ex As IndexOutOfRangeException
             ' If we have no filename on the command line, use stdin
             Infile = New System.IO.StreamReader(Console.OpenStandardInput)
+        Catch ex As Exception
+            ' A named file that cannot be read fails the check like a bad record.
+            Return 1
         End Try
 
         ' The exit code is the count of records failing their checksum, so zero means every record

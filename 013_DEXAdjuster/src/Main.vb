@@ -59,13 +59,17 @@ Public Class Main
         End Try
         Try
             this.InFile = New StreamReader(args(1))
-        Catch
+        Catch ex As IndexOutOfRangeException
             this.InFile = New StreamReader(Console.OpenStandardInput)
+        Catch
+            Return 1
         End Try
         Try
             this.OutFile = New StreamWriter(args(2))
-        Catch
+        Catch ex As IndexOutOfRangeException
             this.OutFile = New StreamWriter(Console.OpenStandardOutput)
+        Catch
+            Return 1
         End Try
         Try
             this.LogFile = New StreamWriter(args(3), True)

@@ -28,13 +28,17 @@ Public Module Main
 		End Try
 		Try
 			InFile = New IO.StreamReader(args(0))
-		Catch ex As Exception
+		Catch ex As IndexOutOfRangeException
 			InFile = New IO.StreamReader(Console.OpenStandardInput)
+		Catch ex As Exception
+			Return 1
 		End Try
 		Try
 			OutFile = New IO.StreamWriter(args(1))
-		Catch ex As Exception
+		Catch ex As IndexOutOfRangeException
 			OutFile = New IO.StreamWriter(Console.OpenStandardOutput)
+		Catch ex As Exception
+			Return 1
 		End Try
 		Try
 			LogFile = New IO.StreamWriter(args(2), True)
