@@ -452,8 +452,9 @@ Public Class Main
                     Exit Sub
                 End Try
                 ' Polls about every 10 ms and pumps messages so the tray stays responsive until
-                ' the service reports Stopped, or its status can no longer be read.
-                Do Until IsStopped OrElse Not SyncGetStatus.HasValue
+                ' the service reports Stopped, or its status can no longer be read (Nothing). One
+                ' status query per poll.
+                Do Until SyncGetStatus.GetValueOrDefault(ServiceControllerStatus.Stopped) = ServiceControllerStatus.Stopped
                     Application.DoEvents() : Application.DoEvents()
                     Thread.Sleep(10)
                     Application.DoEvents()
