@@ -107,7 +107,7 @@ Public Class Main
                 ' One tab stop leaves room for the digits plus the two-character mark, so data
                 ' columns line up whether or not a line is marked.
                 Me.Txt.SelectionTabs = _
-                    New Integer() {Me.Txt.SelectionFont.Size * (m_pad + 2)}
+                    New Integer() {Me.Txt.SelectionFont.Size * (m_pad + MarkWidth)}
 
                 For i As Integer = 1 To sl.Length
                     DrawTextLine(sl, i)

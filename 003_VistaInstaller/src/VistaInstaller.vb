@@ -65,20 +65,16 @@ Public Class RegKeyFixer
 
         Dim handleType As Type = asm.GetType("Microsoft.Win32.SafeHandles.SafeRegistryHandle")
 
-        Dim handle As SafeHandle = _
-            DirectCast(Activator.CreateInstance(handleType, BindingFlags.CreateInstance Or _
+        Return DirectCast(Activator.CreateInstance(handleType, BindingFlags.CreateInstance Or _
             BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, _
             New Object() {h, True}, Nothing), SafeHandle)
-
-        Return handle
     End Function
 
 
     Private Function GetAccessControl(ByVal includeSections As AccessControlSections) As RegistrySecurity
-        Dim rs As RegistrySecurity = DirectCast(Activator.CreateInstance(GetType(RegistrySecurity), BindingFlags.CreateInstance Or
+        Return DirectCast(Activator.CreateInstance(GetType(RegistrySecurity), BindingFlags.CreateInstance Or
             BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, _
             New Object() {m_handle, m_name, includeSections}, Nothing), RegistrySecurity)
-        Return rs
     End Function
 
 
@@ -115,14 +111,12 @@ Public Class RegKeyFixer
         Me.disposedValue = True
     End Sub
 
-#Region " IDisposable Support "
     ' Do not change or add Overridable to these methods.
     ' Put cleanup code in Dispose(ByVal disposing As Boolean).
     Public Sub Dispose() Implements IDisposable.Dispose
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub
-#End Region
 #End Region
 
 
@@ -131,12 +125,12 @@ Public Class RegKeyFixer
     End Sub
 
     Public Shared Sub FixKey(ByVal name As String)
-        Using rs As New RegKeyFixer(name, True)
-            rs.SetAccessRule()
+        Using fixer As New RegKeyFixer(name, True)
+            fixer.SetAccessRule()
         End Using
 
-        Using rs As New RegKeyFixer(name, False)
-            rs.SetAccessRule()
+        Using fixer As New RegKeyFixer(name, False)
+            fixer.SetAccessRule()
         End Using
     End Sub
 
@@ -153,7 +147,7 @@ Public Class VistaInstaller
     Dim m_ap As String = ""
 
     Private Sub VistaInstaller_Committed(ByVal sender As Object, ByVal e As System.Configuration.Install.InstallEventArgs) Handles Me.Committed
-        AppPath = Me.Context.Parameters("DIR").ToString
+        AppPath = Me.Context.Parameters("DIR")
 
         FixKey(My.Resources.K)
 
