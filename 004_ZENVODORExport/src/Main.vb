@@ -207,7 +207,7 @@ Public Class Main
         Write(Invoice.StoreDUNS, 9)
         Write(Invoice.VendorDUNS, 9)
         Write(Invoice.Date.ToString("yyMMdd"), 6)
-        Write(Invoice.ShippersComID.ToString, 10)
+        Write(Invoice.ShippersComID, 10)
         Write(Invoice.ShippersLocation, 6)
         Write(Invoice.Date.ToString("yyyyMMdd"), 8)
         Write(Invoice.PO, 6)

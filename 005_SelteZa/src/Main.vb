@@ -82,14 +82,14 @@ Public Class Main
 
         Dim i As Integer
         i = WriteExport(ds)
-        Dim count As String = String.Empty
+        Dim invoiceList As String = String.Empty
         If isb.Length > 0 Then
-            count = ": " & isb.ToString(0, isb.Length - 2)
+            invoiceList = ": " & isb.ToString(0, isb.Length - 2)
         End If
         If i = 1 Then
-            WriteLog("1 Invoice Exported" & count)
+            WriteLog("1 Invoice Exported" & invoiceList)
         Else
-            WriteLog(i.ToString() & " Invoices Exported" & count)
+            WriteLog(i.ToString() & " Invoices Exported" & invoiceList)
         End If
         ' Fails when an invoice could not be exported.
         Return i = ds.FindAll(Function(r) TypeOf r Is SimpleDex.Dex894Record).Count

@@ -57,7 +57,7 @@ Public Module Main
         Try
             ' A missing argument falls back to standard input, so the program can also run as a
             ' pipe; a file that cannot be opened is a failure.
-            InFile = New StreamReader(CStr(args(0)))
+            InFile = New StreamReader(args(0))
         Catch ex As IndexOutOfRangeException
             InFile = New StreamReader(Console.OpenStandardInput)
         Catch ex As Exception
@@ -67,7 +67,7 @@ Public Module Main
         Try
             ' Same fallback as the input: without a second argument the batch goes to standard
             ' output.
-            OutFile = New StreamWriter(CStr(args(1)))
+            OutFile = New StreamWriter(args(1))
         Catch ex As IndexOutOfRangeException
             OutFile = New StreamWriter(Console.OpenStandardOutput)
         Catch ex As Exception
@@ -77,7 +77,7 @@ Public Module Main
         Try
             ' The log opens in append mode so runs add to one file; without a third argument
             ' logging is off and WriteLog does nothing.
-            LogFile = New StreamWriter(CStr(args(2)), True)
+            LogFile = New StreamWriter(args(2), True)
         Catch ex As Exception
             LogFile = Nothing
         End Try
@@ -126,9 +126,9 @@ Public Module Main
         Dim sHexCode As String
         Dim sData As String
         Dim SeperatedData() As String
-        Dim VendorNumber As String = String.Empty
-        Dim PONumber As String = String.Empty
-        Dim InvoiceNumber As Integer
+        Dim DCFlag As String = String.Empty
+        Dim InvoiceNumber As String = String.Empty
+        Dim AdjustmentNumber As Integer
         Dim InvoiceDate As String = String.Empty
         Dim TotalInvoices As Integer
         Dim o As Match
@@ -183,9 +183,9 @@ Public Module Main
                     ' either fails, the transaction is skipped without being counted. Field 6, the
                     ' date, is optional.
                     SeperatedData = m.ToString.Split("*"c)
-                    VendorNumber = SeperatedData(2)
-                    PONumber = SeperatedData(3)
-                    InvoiceNumber = Integer.Parse(SeperatedData(5))
+                    DCFlag = SeperatedData(2)
+                    InvoiceNumber = SeperatedData(3)
+                    AdjustmentNumber = Integer.Parse(SeperatedData(5))
                     Try
                         InvoiceDate = SeperatedData(6)
                     Catch ex As Exception
@@ -214,13 +214,13 @@ Public Module Main
                     t.Append(TotalInvoices)
                     t.Append(vbCrLf)
                     t.Append("G87*R*")
-                    t.Append(VendorNumber)
+                    t.Append(DCFlag)
                     t.Append("*")
-                    t.Append(PONumber)
+                    t.Append(InvoiceNumber)
                     t.Append("*")
                     t.Append(SeperatedData(1))
                     t.Append("*")
-                    t.Append((InvoiceNumber + 1).ToString)
+                    t.Append((AdjustmentNumber + 1).ToString)
                     ' With no date, both the field and its separator are left off.
                     If Not String.IsNullOrEmpty(InvoiceDate) Then
                         t.Append("*")
@@ -245,7 +245,7 @@ Public Module Main
                     t.Append("SE*5*000")
                     t.Append(TotalInvoices)
                     sb.AppendLine(t.ToString)
-                    WriteLog(String.Format("Invoice {0} Acknowledged", PONumber))
+                    WriteLog(String.Format("Invoice {0} Acknowledged", InvoiceNumber))
                 End If
             End If
 
@@ -271,6 +271,6 @@ Public Module Main
     End Function
 
     Public Function SecretCode(ByVal data As String) As String
-        Return CRC.GenerateSignature(data, &H1234S)
+        Return CRC.GenerateSignature(data, &H1234)
     End Function
 End Module
