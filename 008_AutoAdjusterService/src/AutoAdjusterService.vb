@@ -60,12 +60,10 @@ Public Class AutoAdjusterService
             Select Case arg
                 Case "/i", "-i", "/install", "-install"
                     'install service
-                    Dim installToo() As String = New String() {Assembly.GetExecutingAssembly.Location}
-                    System.Configuration.Install.ManagedInstallerClass.InstallHelper(installToo)
+                    System.Configuration.Install.ManagedInstallerClass.InstallHelper(New String() {Assembly.GetExecutingAssembly.Location})
                 Case "/u", "-u", "/uninstall", "-uninstall"
                     'uninstall service
-                    Dim uninstallToo() As String = {"/u", Assembly.GetExecutingAssembly.Location}
-                    System.Configuration.Install.ManagedInstallerClass.InstallHelper(uninstallToo)
+                    System.Configuration.Install.ManagedInstallerClass.InstallHelper(New String() {"/u", Assembly.GetExecutingAssembly.Location})
                 Case Else
                     Dim ServicesToRun() As System.ServiceProcess.ServiceBase
                     ' More than one user Service may run within the same process. To add
@@ -165,13 +163,13 @@ Public Class AutoAdjusterService
         Next
     End Sub
     Private Sub ExportFile(ByVal file As String)
-        Dim dmsName As String = System.IO.Path.GetFileNameWithoutExtension(file)
-        SetStatus(AutoStatusType.Processing, String.Format("Processing Adjustments For {0} ...", dmsName))
+        Dim sFilename As String = System.IO.Path.GetFileNameWithoutExtension(file)
+        SetStatus(AutoStatusType.Processing, String.Format("Processing Adjustments For {0} ...", sFilename))
         infile = file
         ' Settings are reloaded for each file, so changes take effect without restarting the
         ' service.
         DexSettings.Load()
-        session = IO.Path.Combine(DexSettings.Value.DataDir, dmsName)
+        session = IO.Path.Combine(DexSettings.Value.DataDir, sFilename)
         outfile = Path.Combine(Path.Combine(session, "transmit"), "Response.895")
         If Directory.Exists(session) Then Directory.CreateDirectory(Path.GetDirectoryName(outfile))
         If DexSettings.Value.Debug Then
@@ -221,7 +219,7 @@ Public Class AutoAdjusterService
             If proc.ExitCode <> 0 Then
                 Try
                     File.Delete(outfile)
-                Catch generatedExceptionName As Exception
+                Catch ex As Exception
                 End Try
                 Return False
             End If

@@ -60,7 +60,7 @@ Public Class ProjectInstaller
     Private Sub ServiceInstaller1_AfterInstall(ByVal sender As System.Object, ByVal e As System.Configuration.Install.InstallEventArgs) Handles ServiceInstaller1.AfterInstall
         Try
             ServiceForAllUsers(ServiceInstaller1.ServiceName)
-        Catch generatedExceptionName As Exception
+        Catch ex As Exception
         End Try
     End Sub
 

@@ -122,14 +122,14 @@ Public Class Main
     ''' <summary>
     ''' Delegates are created once and reused for every marshalled call.
     ''' </summary>
-    Private m_md As New System.Action(Of Guid, Integer, String)(AddressOf syncMsgReceived)
+    Private m_MsgReceivedAction As New System.Action(Of Guid, Integer, String)(AddressOf syncMsgReceived)
     Private m_PathChangedAction As New System.Action(Of String, Integer)(AddressOf SyncPathChanged)
     Private m_GetStatFunc As New System.Func(Of ServiceControllerStatus?)(AddressOf SyncGetStatus)
     Private m_StartAction As New System.Action(AddressOf SyncStart)
     Private m_StopAction As New System.Action(AddressOf SyncStop)
     Private m_EndAction As New System.Action(AddressOf SyncEnd)
     Private m_RestartAction As New System.Action(AddressOf SyncRestart)
-    Private m_AboutThread As Thread
+    Private m_StatusThread As Thread
     Public Sub New()
         InitializeComponent()
     End Sub
@@ -265,7 +265,7 @@ Public Class Main
         ' Messages may arrive off the UI thread. BeginInvoke queues the work without blocking the
         ' thread that delivered the message.
         If Me.InvokeRequired Then
-            Me.BeginInvoke(m_md, Src, sid, msg)
+            Me.BeginInvoke(m_MsgReceivedAction, Src, sid, msg)
         Else
             syncMsgReceived(Src, sid, msg)
         End If
@@ -299,7 +299,7 @@ Public Class Main
             End Select
         ElseIf StoreDEX.ProcMsg.AutoUI.Equals(Src) AndAlso Session.Id.Equals(sid) Then
             Select Case msg
-                Case "POP" : If DexSettings.Value.ShowIcon Then UpdateAll() Else InvokeShowAbout()
+                Case "POP" : If DexSettings.Value.ShowIcon Then UpdateAll() Else InvokeShowStatus()
                 Case "RESET" : InvokeRestart()
                 Case "STOP" : InvokeStop()
                 Case "START" : InvokeStart()
@@ -469,25 +469,25 @@ Public Class Main
     End Sub
 #End Region
 
-#Region " ShowAbout "
-    Public Sub InvokeShowAbout()
+#Region " ShowStatus "
+    Public Sub InvokeShowStatus()
         If InvokeRequired Then
-            Invoke(New System.Action(AddressOf ShowAbout))
+            Invoke(New System.Action(AddressOf ShowStatus))
         Else
-            ShowAbout()
+            ShowStatus()
         End If
     End Sub
-    Private Sub ShowAbout()
+    Private Sub ShowStatus()
         ' Allows only one status-window thread at a time.
-        If m_AboutThread IsNot Nothing AndAlso _
-            m_AboutThread.IsAlive Then Exit Sub
+        If m_StatusThread IsNot Nothing AndAlso _
+            m_StatusThread.IsAlive Then Exit Sub
         ' FOR JUST MEMORY SAKE
         StatusForm.DoUpdate(NI.Icon, stext)
         ' StatusForm runs its own message loop on a separate thread. Windows Forms requires that
         ' thread to be STA.
-        m_AboutThread = New System.Threading.Thread(AddressOf StatusForm.Go)
-        m_AboutThread.SetApartmentState(Threading.ApartmentState.STA)
-        m_AboutThread.Start()
+        m_StatusThread = New System.Threading.Thread(AddressOf StatusForm.Go)
+        m_StatusThread.SetApartmentState(Threading.ApartmentState.STA)
+        m_StatusThread.Start()
     End Sub
 #End Region
 #End Region
@@ -524,11 +524,11 @@ Public Class Main
     End Sub
 
     Private Sub NI_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NI.DoubleClick
-        InvokeShowAbout()
+        InvokeShowStatus()
     End Sub
 
     Private Sub MuShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MuShow.Click
-        InvokeShowAbout()
+        InvokeShowStatus()
     End Sub
 
 #End Region
