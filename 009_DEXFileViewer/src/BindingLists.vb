@@ -5,26 +5,26 @@ Imports System.Collections.Generic
 Imports StoreDEX.SimpleDex
 
 Public Class ListFile
-    Private m_f As String
-    Private m_n As String
-    Public Sub New(ByVal f As String)
-        m_f = f
+    Private m_fullName As String
+    Private m_name As String
+    Public Sub New(ByVal fullName As String)
+        m_fullName = fullName
         Try
             ' GetFileName can throw on a path with invalid characters; the whole string is then
             ' shown as the name.
-            m_n = IO.Path.GetFileName(f)
+            m_name = IO.Path.GetFileName(fullName)
         Catch ex As Exception
-            m_n = f
+            m_name = fullName
         End Try
     End Sub
     Public ReadOnly Property Name() As String
         Get
-            Return Me.m_n
+            Return Me.m_name
         End Get
     End Property
     Public ReadOnly Property FullName() As String
         Get
-            Return Me.m_f
+            Return Me.m_fullName
         End Get
     End Property
 

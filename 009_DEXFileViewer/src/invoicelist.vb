@@ -184,7 +184,7 @@ Public MustInherit Class InvoiceComparer
         End Sub
 
         Public Overloads Overrides Function Compare(ByVal x As DexInvoiceHeader, ByVal y As DexInvoiceHeader) As Integer
-            Return CType(x.Status, System.IComparable).CompareTo(y.Status)
+            Return x.Status.CompareTo(y.Status)
         End Function
 
     End Class
@@ -197,7 +197,7 @@ Public MustInherit Class InvoiceComparer
         End Sub
 
         Public Overloads Overrides Function Compare(ByVal x As DexInvoiceHeader, ByVal y As DexInvoiceHeader) As Integer
-            Return CType(y.Status, System.IComparable).CompareTo(x.Status)
+            Return y.Status.CompareTo(x.Status)
         End Function
 
     End Class
