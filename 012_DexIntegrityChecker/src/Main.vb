@@ -1,16 +1,12 @@
 #Region "Imports"
-#Region "Imports"
 
 Imports StoreDEX
 Imports System.Runtime.InteropServices
 
 #End Region
 
-#End Region
-
 Public Class Main
 
-#Region "Public Enums"
 #Region "Public Enums"
 
     Public Enum ErrorModes As UInt32
@@ -20,8 +16,6 @@ Public Class Main
         SEM_NOGPFAULTERRORBOX = &H2
         SEM_NOOPENFILEERRORBOX = &H8000
     End Enum
-
-#End Region
 
 #End Region
 

@@ -119,7 +119,7 @@ Public Class Main
         End Try
         ' Cutoff in the same format as the file names. With AdjArchiveDays = 7, copies stamped
         ' more than seven days before now are removed.
-        Dim dtstring As String = Now.AddDays(0 - DexSettings.Value.AdjArchiveDays).ToString("yyMMddHHmmss")
+        Dim dtstring As String = Now.AddDays(-DexSettings.Value.AdjArchiveDays).ToString("yyMMddHHmmss")
         For Each fn As String In Directory.GetFiles(archivedir)
             ' The stamp is fixed-width, so comparing the file name as a string orders it by time.
             ' Any name that sorts below the cutoff is deleted, whatever its origin.
@@ -133,7 +133,7 @@ Public Class Main
     End Sub
 
     Public Function CreateAdj() As Boolean
-        Dim ds As StoreDEX.SimpleDex.DexSession
+        Dim ds As DexSession
         ds = New DexSession(recordfiles)
         ' With no records the input is never read or archived.
         If ds.RecordCount <= 0 Then

@@ -165,7 +165,7 @@ Public Module Main
 		Return True
 	End Function
 	Public Function SecretCode(ByVal data As String) As String
-		Return CRC.GenerateSignature(data, 4660)
+		Return CRC.GenerateSignature(data, &H1234)
 	End Function
 
 
