@@ -41,16 +41,16 @@ End Enum
 ''' The DEX/UCS version this library reads and writes.
 ''' </summary>
 Public NotInheritable Class DexVersion
-    Private ReadOnly m_v As String
+    Private ReadOnly m_text As String
 
-    Private Sub New(ByVal v As String)
-        m_v = v
+    Private Sub New(ByVal text As String)
+        m_text = text
     End Sub
 
     Public Shared ReadOnly [Default] As New DexVersion("004010UCS")
 
     Public Overrides Function ToString() As String
-        Return m_v
+        Return m_text
     End Function
 End Class
 

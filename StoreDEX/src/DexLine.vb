@@ -4,19 +4,19 @@
 Public Class DexLine
     Private ReadOnly m_text As String
     Private ReadOnly m_fields() As String
-    Private ReadOnly m_line As Integer
+    Private ReadOnly m_lineNumber As Integer
 
     Public Sub New(ByVal text As String, ByVal lineNumber As Integer)
         m_text = If(text, String.Empty)
         m_fields = m_text.Split("*"c)
-        m_line = lineNumber
+        m_lineNumber = lineNumber
     End Sub
 
     ''' <summary>
     ''' Splits text at CRLF, LF or CR; a line break at the end gives no empty last line.
     ''' </summary>
     Public Shared Function SplitDexTextLines(ByVal text As String) As String()
-        Dim l() As String = If(text, String.Empty).Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Split(ChrW(10))
+        Dim l() As String = If(text, String.Empty).Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Split(CChar(vbLf))
         If l.Length > 0 AndAlso l(l.Length - 1).Length = 0 Then ReDim Preserve l(l.Length - 2)
         Return l
     End Function
@@ -32,7 +32,7 @@ Public Class DexLine
     ''' </summary>
     Public ReadOnly Property LineNumber() As Integer
         Get
-            Return m_line
+            Return m_lineNumber
         End Get
     End Property
 

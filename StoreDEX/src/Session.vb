@@ -43,7 +43,7 @@ Public NotInheritable Class Session
     Private Shared Function RunsAssembly(ByVal pid As Integer, ByVal exe As String) As Boolean
         Dim f As String = "/proc/" & pid & "/cmdline"
         If Not IO.File.Exists(f) Then Return False
-        Dim args() As String = IO.File.ReadAllText(f).Split(ChrW(0))
+        Dim args() As String = IO.File.ReadAllText(f).Split(CChar(vbNullChar))
         For i As Integer = 1 To args.Length - 1
             If Not args(i).StartsWith("-") Then Return String.Equals(IO.Path.GetFileName(args(i)), exe, StringComparison.OrdinalIgnoreCase)
         Next
